@@ -340,6 +340,7 @@ Public Class ComboBoxWithGrid
             If Trim(DisplayMember.ToString) = "" Then
                 If DataTableObject.Columns.Count > 0 Then DisplayMember = DataTableObject.Columns.Item(0).ColumnName
             End If
+            datatabletemp.DefaultView.Sort = DisplayMember
             ' The filter takes the text up to the caret plus the key being typed, so the match
             ' runs on what the user has actually entered and not on the completion already shown
             ' after the caret. Single quotes are doubled for the filter expression. For example,
@@ -543,6 +544,7 @@ Public Class ComboBoxWithGrid
         Me.Focus()
         _grid.Height = 0
         _grid.Visible = True
+        If IsNothing(Timer1) = False Then Timer1.Enabled = False
         Timer1 = New Timer : Timer1.Interval = 1
         Timer1.Enabled = True
         AddHandler Timer1.Tick, AddressOf Timer1_Tick

@@ -414,6 +414,7 @@ Partial Public Class TextBoxWithDataGrid
                     DisplayMember = dt.Columns(0).ColumnName
                 End If
             End If
+            dt2.DefaultView.Sort = DisplayMember
             ' The prefix is the editor text up to the caret plus the typed key. For example, with
             ' text "cab", the caret at 2 and "r" typed, rows are filtered on "car%". The filter is
             ' set on a copy so the grid's own view stays unfiltered.

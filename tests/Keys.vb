@@ -36,4 +36,8 @@ Module Keys
         Raise(target, "OnLeave", EventArgs.Empty)
     End Sub
 
+    Sub Click(ByVal target As Control)
+        Raise(target, "OnClick", EventArgs.Empty)
+    End Sub
+
 End Module

@@ -1,0 +1,189 @@
+Imports ControlsWithValidation
+
+Public Class ComboBoxWithGridTests
+    Implements IDisposable
+
+    Private ReadOnly combo As New ComboBoxWithGrid With {.Width = 150}
+    Private ReadOnly host As New FormHost(combo)
+    Private ReadOnly table As DataTable = FormHost.Products()
+
+    ''' <summary>The data is set once the form is shown, and the grid is sorted by Name.</summary>
+    Private Sub Bind()
+        combo.DataTableObject = table
+        combo.DisplayMember = "Name"
+    End Sub
+
+    Private Function CurrentName() As String
+        Return combo.Grid.Item(combo.Grid.CurrentRowIndex, 0).ToString()
+    End Function
+
+    <Fact>
+    Public Sub TypingAPrefixCompletesFromTheFirstMatchInNameOrder()
+        combo.DataTableObject = table
+        combo.DisplayMember = "Name"
+        TypeIn(combo, "c")
+        Assert.Equal("car", combo.Text)
+        Assert.Equal(1, combo.SelectionStart)
+        Assert.Equal("ar", combo.SelectedText)
+        TypeIn(combo, "art")
+        Assert.Equal("carton", combo.Text)
+        Assert.Equal("on", combo.SelectedText)
+        Assert.Equal("carton", CurrentName())
+        TypeIn(combo, "x")
+        Assert.Equal("cartx", combo.Text)
+    End Sub
+
+    <Fact>
+    Public Sub DownAndUpMoveTheRowAndOpenTheDropDown()
+        Bind()
+        KeyDown(combo, System.Windows.Forms.Keys.Down)
+        Assert.Equal("apple", combo.Text)
+        Assert.True(combo.Grid.Visible)
+        KeyDown(combo, System.Windows.Forms.Keys.Down)
+        KeyDown(combo, System.Windows.Forms.Keys.Down)
+        Assert.Equal("carton", combo.Text)
+        Assert.Equal("carton", CurrentName())
+        Assert.Equal(6, combo.SelectionLength)
+        KeyDown(combo, System.Windows.Forms.Keys.Up)
+        Assert.Equal("car", combo.Text)
+        KeyDown(combo, System.Windows.Forms.Keys.Up)
+        KeyDown(combo, System.Windows.Forms.Keys.Up)
+        Assert.Equal("apple", combo.Text)
+        Assert.True(combo.Grid.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub DropDownGrowsToItsHeightAndTheArrowTogglesIt()
+        Bind()
+        combo.HeightGrid = 60
+        Dim arrow As Control = host.Form.Controls.OfType(Of PictureBox)().Single()
+        Click(arrow)
+        Assert.True(combo.Grid.Visible)
+        Dim waited As Stopwatch = Stopwatch.StartNew()
+        Do While combo.Grid.Height < 60 AndAlso waited.ElapsedMilliseconds < 5000
+            Application.DoEvents()
+        Loop
+        Threading.Thread.Sleep(50)
+        Application.DoEvents()
+        Assert.Equal(60, combo.Grid.Height)
+        Assert.Equal(combo.Bottom, combo.Grid.Top)
+        Click(arrow)
+        Assert.False(combo.Grid.Visible)
+    End Sub
+
+    <Theory>
+    <InlineData(System.Windows.Forms.Keys.Enter)>
+    <InlineData(System.Windows.Forms.Keys.Tab)>
+    <InlineData(System.Windows.Forms.Keys.Escape)>
+    Public Sub EnterTabAndEscapeCloseTheDropDown(ByVal key As System.Windows.Forms.Keys)
+        Bind()
+        TypeIn(combo, "p")
+        combo.ShowGrid()
+        KeyUp(combo, key)
+        Assert.False(combo.Grid.Visible)
+        Assert.Equal(4, combo.SelectionStart)
+        Assert.Equal(0, combo.SelectionLength)
+    End Sub
+
+    <Fact>
+    Public Sub LeaveCopiesTheRowIntoTheBoundObjects()
+        table.Columns.Add("Note", GetType(String)).DefaultValue = ""
+        For Each row As DataRow In table.Rows
+            row("Note") = ""
+        Next
+        Bind()
+        Dim price As New TextBox, code As New NumericUpDown With {.Maximum = 100}
+        Dim stock As New CheckBox, note As New TextBox With {.Text = "kept"}
+        combo.BindObjects.Add(price, "Text", "Price")
+        combo.BindObjects.Add(code, "Value", "Code")
+        combo.BindObjects.Add(stock, "Checked", "InStock")
+        combo.BindObjects.Add(note, "Text", "Note")
+        TypeIn(combo, "car")
+        Leave(combo)
+        Assert.Equal(9000D.ToString(), price.Text)
+        Assert.Equal(10D, code.Value)
+        Assert.True(stock.Checked)
+        Assert.Equal("kept", note.Text)
+        ' Text that is not the current row's name copies nothing.
+        price.Text = ""
+        combo.Text = "ca"
+        Leave(combo)
+        Assert.Equal("", price.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ManuallyBoundObjectsWaitForSetBindObjects()
+        Bind()
+        Dim price As New TextBox
+        combo.BindObjects.Add(price, "Text", "Price")
+        combo.ManuallyBindObjects = True
+        TypeIn(combo, "pe")
+        Leave(combo)
+        Assert.Equal("", price.Text)
+        combo.SetBindObjects()
+        Assert.Equal(0.75D.ToString(), price.Text)
+    End Sub
+
+    <Fact>
+    Public Sub SearchMatchingValueSelectsTheExactMatchOnly()
+        Assert.Equal("", combo.SelectedValue)
+        Bind()
+        combo.Text = "pea"
+        combo.SearchMatchingValue()
+        Assert.Equal("apple", combo.SelectedValue)
+        combo.Text = "pear"
+        combo.SearchMatchingValue()
+        Assert.Equal("pear", combo.SelectedValue)
+        Assert.Equal("40", combo.GetValueOf("Code"))
+        combo.DisplayMember = Nothing
+        Assert.Equal("", combo.GetValueOf("Code"))
+    End Sub
+
+    <Fact>
+    Public Sub ColumnStylesFollowTheColumnTypes()
+        combo.DateFormatString = "yyyy-MM-dd"
+        Bind()
+        Dim styles As GridColumnStylesCollection = combo.Grid.TableStyles("Products").GridColumnStyles
+        Assert.Equal({"Name", "Code", "Price", "Added", "InStock"}, styles.Cast(Of DataGridColumnStyle).Select(Function(s) s.HeaderText))
+        Assert.Equal("yyyy-MM-dd", CType(styles("Added"), DataGridTextBoxColumn).Format)
+        Assert.Equal("", CType(styles("Price"), DataGridTextBoxColumn).Format)
+        Assert.IsType(Of DataGridBoolColumn)(styles("InStock"))
+    End Sub
+
+    <Fact>
+    Public Sub SpareWidthIsSpreadOverTheColumns()
+        Bind()
+        Dim styles As GridColumnStylesCollection = combo.Grid.TableStyles(0).GridColumnStyles
+        Dim before As Integer() = styles.Cast(Of DataGridColumnStyle).Select(Function(s) s.Width).ToArray()
+        Assert.All(before, Sub(w) Assert.True(w > 0))
+        combo.Left += 5
+        Dim grown As Integer() = styles.Cast(Of DataGridColumnStyle).Select(Function(s, i) s.Width - before(i)).ToArray()
+        Assert.All(grown, Sub(d) Assert.Equal(grown(0), d))
+        Assert.InRange(before.Sum() + grown.Sum(), 300 - 23 - 3, 300 - 23 + 3)
+        Assert.False(combo.Grid.Visible)
+        Assert.Equal(combo.Left, combo.Grid.Left)
+    End Sub
+
+    <Fact>
+    Public Sub KeyRulesApplyBeforeCompletion()
+        Bind()
+        combo.IsNumeric = True
+        TypeIn(combo, "-1a.2.-!")
+        Assert.Equal("-1.2", combo.Text)
+        combo.Text = ""
+        combo.IsNumeric = False
+        combo.IsInteger = True
+        TypeIn(combo, "-3.4")
+        Assert.Equal("-34", combo.Text)
+        combo.IsInteger = False
+        Assert.True(Press(combo, "*"c))
+        combo.DoNotValidate = True
+        Assert.False(Press(combo, "*"c))
+        Assert.False(Press(combo, "c"c))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        host.Dispose()
+    End Sub
+
+End Class
