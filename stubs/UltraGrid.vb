@@ -5,48 +5,39 @@
 Namespace Infragistics.Win.UltraWinGrid
 
     Public Enum AllowAddNew
-        [Default]
         No
     End Enum
 
     Public Enum CellClickAction
-        [Default]
         RowSelect
     End Enum
 
     Public Enum ColumnAutoSizeMode
-        [Default]
         AllRowsInBand
     End Enum
 
     Public Enum HeaderClickAction
-        [Default]
         SortMulti
     End Enum
 
     Public Enum SelectType
-        [Default]
         None
         [Single]
     End Enum
 
     Public Enum ScrollBounds
-        [Default]
         ScrollToLastItem
     End Enum
 
     Public Enum ScrollStyle
-        [Default]
         Immediate
     End Enum
 
     Public Enum TabNavigation
-        [Default]
         NextControl
     End Enum
 
     Public Enum ViewStyle
-        [Default]
         SingleBand
     End Enum
 
