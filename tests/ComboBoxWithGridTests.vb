@@ -36,18 +36,18 @@ Public Class ComboBoxWithGridTests
     <Fact>
     Public Sub DownAndUpMoveTheRowAndOpenTheDropDown()
         Bind()
-        KeyDown(combo, System.Windows.Forms.Keys.Down)
+        KeyDown(combo, Keys.Down)
         Assert.Equal("apple", combo.Text)
         Assert.True(combo.Grid.Visible)
-        KeyDown(combo, System.Windows.Forms.Keys.Down)
-        KeyDown(combo, System.Windows.Forms.Keys.Down)
+        KeyDown(combo, Keys.Down)
+        KeyDown(combo, Keys.Down)
         Assert.Equal("carton", combo.Text)
         Assert.Equal("carton", CurrentName())
         Assert.Equal(6, combo.SelectionLength)
-        KeyDown(combo, System.Windows.Forms.Keys.Up)
+        KeyDown(combo, Keys.Up)
         Assert.Equal("car", combo.Text)
-        KeyDown(combo, System.Windows.Forms.Keys.Up)
-        KeyDown(combo, System.Windows.Forms.Keys.Up)
+        KeyDown(combo, Keys.Up)
+        KeyDown(combo, Keys.Up)
         Assert.Equal("apple", combo.Text)
         Assert.True(combo.Grid.Visible)
     End Sub
@@ -72,9 +72,9 @@ Public Class ComboBoxWithGridTests
     End Sub
 
     <Theory>
-    <InlineData(System.Windows.Forms.Keys.Enter)>
-    <InlineData(System.Windows.Forms.Keys.Tab)>
-    <InlineData(System.Windows.Forms.Keys.Escape)>
+    <InlineData(Keys.Enter)>
+    <InlineData(Keys.Tab)>
+    <InlineData(Keys.Escape)>
     Public Sub EnterTabAndEscapeCloseTheDropDown(ByVal key As System.Windows.Forms.Keys)
         Bind()
         TypeIn(combo, "p")

@@ -4,7 +4,7 @@ Imports System.Reflection
 ''' Raises keys and focus changes through a control's own protected On... methods, as Windows Forms
 ''' does when a user types.
 ''' </summary>
-Module Keys
+Module UserInput
 
     Private Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
         GetType(Control).GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, New Object() {e})
@@ -24,11 +24,11 @@ Module Keys
         Next
     End Sub
 
-    Sub KeyDown(ByVal target As Control, ByVal key As System.Windows.Forms.Keys)
+    Sub KeyDown(ByVal target As Control, ByVal key As Keys)
         Raise(target, "OnKeyDown", New KeyEventArgs(key))
     End Sub
 
-    Sub KeyUp(ByVal target As Control, ByVal key As System.Windows.Forms.Keys)
+    Sub KeyUp(ByVal target As Control, ByVal key As Keys)
         Raise(target, "OnKeyUp", New KeyEventArgs(key))
     End Sub
 
