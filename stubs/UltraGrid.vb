@@ -84,13 +84,17 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Public Class UltraGridRow
-        Private ReadOnly _grid As UltraGrid
         Friend ReadOnly Row As DataGridViewRow
 
-        Friend Sub New(ByVal grid As UltraGrid, ByVal row As DataGridViewRow)
-            _grid = grid
+        Friend Sub New(ByVal row As DataGridViewRow)
             Me.Row = row
         End Sub
+
+        Private ReadOnly Property Grid As UltraGrid
+            Get
+                Return CType(Row.DataGridView, UltraGrid)
+            End Get
+        End Property
 
         Public ReadOnly Property Cells(ByVal columnName As String) As UltraGridCell
             Get
@@ -100,7 +104,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Public ReadOnly Property Activated As Boolean
             Get
-                Return _grid.CurrentRow Is Row
+                Return Grid.CurrentRow Is Row
             End Get
         End Property
 
@@ -112,10 +116,10 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return Row.Selected
             End Get
             Set(ByVal value As Boolean)
-                Dim before As Integer = _grid.SelectedIndex()
-                If value Then _grid.ClearSelection()
+                Dim before As Integer = Grid.SelectedIndex()
+                If value Then Grid.ClearSelection()
                 Row.Selected = value
-                _grid.RaiseIfChanged(before)
+                Grid.RaiseIfChanged(before)
             End Set
         End Property
     End Class
@@ -138,7 +142,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Public Shadows ReadOnly Property Rows(ByVal index As Integer) As UltraGridRow
             Get
-                Return New UltraGridRow(Me, MyBase.Rows(index))
+                Return New UltraGridRow(MyBase.Rows(index))
             End Get
         End Property
 
@@ -148,7 +152,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property ActiveRow As UltraGridRow
             Get
                 If CurrentRow Is Nothing Then Return Nothing
-                Return New UltraGridRow(Me, CurrentRow)
+                Return New UltraGridRow(CurrentRow)
             End Get
             Set(ByVal value As UltraGridRow)
                 If value Is Nothing Then

@@ -19,8 +19,7 @@ Public Class ComboBoxWithGridTests
 
     <Fact>
     Public Sub TypingAPrefixCompletesFromTheFirstMatchInNameOrder()
-        combo.DataTableObject = table
-        combo.DisplayMember = "Name"
+        Bind()
         TypeIn(combo, "c")
         Assert.Equal("car", combo.Text)
         Assert.Equal(1, combo.SelectionStart)
