@@ -431,9 +431,10 @@ Public Class ComboBoxWithGrid
         End If
     End Sub
     Private Sub ComboBoxWithGrid_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Leave
-        ' When focus moved into the grid, it is left open. Grid_GotFocus then copies the row into
-        ' Text and returns focus here.
-        If _grid.ContainsFocus = False Then HideGrid()
+        ' When focus moved into the grid, it is left open. Under Mono, Leave comes before the grid
+        ' holds the focus, while the container's ActiveControl already is the grid.
+        ' Grid_GotFocus then copies the row into Text and returns focus here.
+        If _grid.ContainsFocus = False AndAlso GetContainerControl().ActiveControl IsNot _grid Then HideGrid()
         ' Leaving the box pushes the current row into the bound objects, unless
         ' ManuallyBindObjects is set.
         If ManuallyBindObjects = False Then

@@ -13,6 +13,14 @@ Public Class ComboBoxWithGridTests
         combo.DisplayMember = "Name"
     End Sub
 
+    ''' <summary>The drop-down opens in steps on a timer, up to HeightGrid.</summary>
+    Private Sub WaitForTheGridToGrow()
+        Dim waited As Stopwatch = Stopwatch.StartNew()
+        Do While combo.Grid.Height < combo.HeightGrid AndAlso waited.ElapsedMilliseconds < 5000
+            Application.DoEvents()
+        Loop
+    End Sub
+
     Private Function CurrentName() As String
         Return combo.Grid.Item(combo.Grid.CurrentRowIndex, 0).ToString()
     End Function
@@ -58,15 +66,28 @@ Public Class ComboBoxWithGridTests
         Dim arrow As Control = host.Form.Controls.OfType(Of PictureBox)().Single()
         Click(arrow)
         Assert.True(combo.Grid.Visible)
-        Dim waited As Stopwatch = Stopwatch.StartNew()
-        Do While combo.Grid.Height < 60 AndAlso waited.ElapsedMilliseconds < 5000
-            Application.DoEvents()
-        Loop
+        WaitForTheGridToGrow()
         Threading.Thread.Sleep(50)
         Application.DoEvents()
         Assert.Equal(60, combo.Grid.Height)
         Assert.Equal(combo.Bottom, combo.Grid.Top)
         Click(arrow)
+        Assert.False(combo.Grid.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ClickingARowOfTheOpenDropDownChoosesIt()
+        Bind()
+        combo.Focus()
+        TypeIn(combo, "c")
+        combo.ShowGrid()
+        WaitForTheGridToGrow()
+        ' Under Mono a click first makes the grid the form's active control, then gives it the mouse.
+        combo.Grid.Select()
+        Dim pear As Drawing.Rectangle = combo.Grid.GetCellBounds(3, 0)
+        ClickAt(combo.Grid, New Drawing.Point(pear.X + 2, pear.Y + 2))
+        Assert.Equal("pear", combo.Text)
+        Assert.Equal("pear", combo.SelectedValue)
         Assert.False(combo.Grid.Visible)
     End Sub
 

@@ -40,4 +40,11 @@ Module UserInput
         Raise(target, "OnClick", EventArgs.Empty)
     End Sub
 
+    ''' <summary>Presses and releases the left button at a point of the control.</summary>
+    Sub ClickAt(ByVal target As Control, ByVal point As Drawing.Point)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, point.X, point.Y, 0)
+        Raise(target, "OnMouseDown", e)
+        Raise(target, "OnMouseUp", e)
+    End Sub
+
 End Module
