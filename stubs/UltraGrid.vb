@@ -178,7 +178,12 @@ Namespace Infragistics.Win.UltraWinGrid
             RaiseIfChanged(before)
         End Sub
 
+        ''' <summary>
+        ''' Enter moves no row and changes no selection: the control that holds the grid acts on
+        ''' its KeyUp.
+        ''' </summary>
         Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
+            If e.KeyCode = Keys.Enter Then Return True
             Dim before As Integer = SelectedIndex()
             ProcessDataGridViewKey = MyBase.ProcessDataGridViewKey(e)
             RaiseIfChanged(before)

@@ -41,10 +41,27 @@ Public Class TextBoxWithDataGridTests
         Show()
         box.ShowDatagrid()
         Dim cell As Rectangle = box.UltraGrid.GetCellDisplayRectangle(0, 3, False)
-        Dim click As New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0)
-        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box.UltraGrid, {click})
+        ClickAt(box.UltraGrid, New Point(cell.X + 2, cell.Y + 2))
         Assert.Equal("pear", Editor.Text)
         Assert.Equal(40, box.ValueFieldValue)
+        Assert.False(box.UltraGrid.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub EnterInTheGridKeepsTheRowMovedTo()
+        box.ValueFieldName = "Code"
+        Show()
+        TypeIn(Editor, "c")
+        ' Down in the editor opens the grid and focuses it, so its KeyUp and later keys go to the grid.
+        KeyDown(Editor, Keys.Down)
+        KeyUp(box.UltraGrid, Keys.Down)
+        KeyDown(box.UltraGrid, Keys.Down)
+        KeyUp(box.UltraGrid, Keys.Down)
+        Assert.Equal("carton", Editor.Text)
+        KeyDown(box.UltraGrid, Keys.Enter)
+        KeyUp(box.UltraGrid, Keys.Enter)
+        Assert.Equal("carton", Editor.Text)
+        Assert.Equal(30, box.ValueFieldValue)
         Assert.False(box.UltraGrid.Visible)
     End Sub
 
