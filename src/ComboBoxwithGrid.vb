@@ -178,10 +178,13 @@ Public Class ComboBoxWithGrid
             _cmdok = New PictureBox
             Try
                 ' The relative path is resolved against the current working directory. The second
-                ' path is tried only if that load throws.
+                ' path is tried only if that load throws. Where neither exists the arrow is blank.
                 _cmdok.Image = System.Drawing.Bitmap.FromFile("ArrowForComboBox.bmp")
             Catch
-                _cmdok.Image = System.Drawing.Bitmap.FromFile("C:\ArrowForComboBox.bmp")
+                Try
+                    _cmdok.Image = System.Drawing.Bitmap.FromFile("C:\ArrowForComboBox.bmp")
+                Catch
+                End Try
             End Try
             Parent.Controls.Add(_cmdok)
 
@@ -198,6 +201,7 @@ Public Class ComboBoxWithGrid
             If IsNothing(Parent.Parent) = False Then
                 AddHandler Parent.Parent.Click, AddressOf Parent_Form_Click
             End If
+            ComboBoxWithGrid_EnabledChanged(Me, e)
         End If
         ResizeMove()
     End Sub
@@ -331,21 +335,22 @@ Public Class ComboBoxWithGrid
                     End If
                 End If
             End If
-            If IsNothing(DataTableObject) Then Exit Sub
+            If IsNothing(DataTableObject) Or e.Handled Then Exit Sub
 
             ' The filter is applied to a copy, so the bound table's own DefaultView, which the
             ' grid shows, keeps all its rows.
             Dim datatabletemp As New System.Data.DataTable
             datatabletemp = DataTableObject.Copy
-            If Trim(DisplayMember.ToString) = "" Then
+            If Trim(DisplayMember) = "" Then
                 If DataTableObject.Columns.Count > 0 Then DisplayMember = DataTableObject.Columns.Item(0).ColumnName
             End If
             datatabletemp.DefaultView.Sort = DisplayMember
             ' The filter takes the text up to the caret plus the key being typed, so the match
             ' runs on what the user has actually entered and not on the completion already shown
-            ' after the caret. Single quotes are doubled for the filter expression. For example,
-            ' Text "abc", caret at 2 and key "x" give DisplayMember like 'abx%'.
-            datatabletemp.DefaultView.RowFilter = DisplayMember & " like '" & Replace(Mid(Mid(Text, 1, SelectionStart) & e.KeyChar.ToString, 1, SelectionStart + 1), "'", "''") & "%'"
+            ' after the caret. Brackets and wildcards are bracketed and single quotes doubled, so
+            ' each matches as itself. For example, Text "abc", caret at 2 and key "x" give
+            ' DisplayMember like 'abx%'.
+            datatabletemp.DefaultView.RowFilter = DisplayMember & " like '" & Replace(System.Text.RegularExpressions.Regex.Replace(Mid(Mid(Text, 1, SelectionStart) & e.KeyChar.ToString, 1, SelectionStart + 1), "[\[\]*%]", "[$0]"), "'", "''") & "%'"
             Dim indexx As Integer = -1
             If datatabletemp.DefaultView.Count > 0 Then
                 ' Find only works on a view sorted by the searched column. The index it returns is
@@ -355,7 +360,7 @@ Public Class ComboBoxWithGrid
                 indexx = DataTableObject.DefaultView.Find(datatabletemp.DefaultView(0).Item(DisplayMember).ToString)
             End If
             If indexx >= 0 Then
-                If Grid.CurrentRowIndex > 0 Then Grid.UnSelect(Grid.CurrentRowIndex)
+                If Grid.CurrentRowIndex >= 0 Then Grid.UnSelect(Grid.CurrentRowIndex)
                 Grid.Select(indexx)
                 Grid.CurrentRowIndex = indexx
                 ' The caret goes just after the typed character. The rest of the completed value
@@ -463,7 +468,8 @@ Public Class ComboBoxWithGrid
     End Sub
     Private Sub ComboBoxWithGrid_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.EnabledChanged
         ' The grid and the arrow are separate controls on the parent, so they must follow Enabled
-        ' by hand.
+        ' by hand, from the time the parent is set.
+        If IsNothing(_grid) Then Exit Sub
         _grid.Enabled = Me.Enabled
         _cmdok.Enabled = Me.Enabled
     End Sub
@@ -581,7 +587,7 @@ Public Class ComboBoxWithGrid
             If Grid.CurrentRowIndex >= 0 Then
                 ' Values are copied only while Text equals the current row's display value. Text
                 ' that does not match a row leaves the bound objects as they are.
-                If Grid.Item(Grid.CurrentRowIndex, DataTableObject.Columns(DisplayMember).Ordinal).ToString = Text Then
+                If RTrim(Grid.Item(Grid.CurrentRowIndex, DataTableObject.Columns(DisplayMember).Ordinal).ToString) = Text Then
                     For loopx As Integer = 0 To BindObjects.Count - 1
                         Dim objx As BindingObjectClass = BindObjects.Item(loopx)
                         ' The copy stops at the first entry with no instance, so later entries are
@@ -646,7 +652,7 @@ Public Class ComboBoxWithGrid
         Dim longest As Single = 0
         Dim numRows As Integer
         Dim a As Integer
-        numRows = CType(Grid.DataSource, DataTable).Rows.Count
+        numRows = CType(Grid.DataSource, DataTable).DefaultView.Count
         Dim g As Graphics = Graphics.FromHwnd(Grid.Handle)
         Dim sf As StringFormat = New StringFormat(StringFormat.GenericTypographic)
         a = 0
@@ -660,6 +666,7 @@ Public Class ComboBoxWithGrid
             a += 1
         Loop
         g.Dispose()
+        sf.Dispose()
         ' The style is looked up by TableName, which relies on CreateTableStyle using the table
         ' name as the mapping name.
         Grid.TableStyles(DataTableObject.TableName).GridColumnStyles(col).Width() = longest
@@ -712,6 +719,7 @@ Public Class ComboBoxWithGrid
 
     Private Sub ComboBoxWithGrid_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
         ResizeMove()
+        If IsNothing(_cmdok) Then Exit Sub
         ' The arrow follows the control's visibility. The grid is only ever hidden here and is
         ' never shown just because the control became visible.
         _cmdok.Visible = Me.Visible
@@ -749,7 +757,7 @@ Public Class ComboBoxWithGrid
             Dim datatabletemp As New System.Data.DataTable
             datatabletemp = DataTableObject.Copy
             ' When the display member is blank, the first column is used.
-            If Trim(DisplayMember.ToString) = "" Then
+            If Trim(DisplayMember) = "" Then
                 If DataTableObject.Columns.Count > 0 Then DisplayMember = DataTableObject.Columns.Item(0).ColumnName
             End If
             ' Quotes are doubled so a value like O'Brien stays a valid filter literal.
@@ -760,7 +768,7 @@ Public Class ComboBoxWithGrid
                 indexx = DataTableObject.DefaultView.Find(datatabletemp.DefaultView(0).Item(DisplayMember).ToString)
             End If
             If indexx >= 0 Then
-                If Grid.CurrentRowIndex > 0 Then Grid.UnSelect(Grid.CurrentRowIndex)
+                If Grid.CurrentRowIndex >= 0 Then Grid.UnSelect(Grid.CurrentRowIndex)
                 Grid.Select(indexx)
                 Grid.CurrentRowIndex = indexx
                 Dim junk As Integer = SelectionStart + 1

@@ -116,7 +116,7 @@ Public Class DatagridFormatted
 
 
         'Set rowcount
-        RowCount = CType(DataSource, data.datatable).Rows.Count
+        RowCount = CType(DataSource, data.datatable).DefaultView.Count
 
         ' Measures with the grid's own window so the widths match what it draws.
         gr = Graphics.FromHwnd(Handle)
@@ -132,6 +132,7 @@ Public Class DatagridFormatted
         'The length of the longest string is now stored
         'So let's set the column styles width to the width of this string
         gr.Dispose()
+        sF.Dispose()
         ' CType rounds to the nearest integer, so a width of 87.6 becomes 88.
         TableStyles(DataTableObject.TableName).GridColumnStyles(col).Width = CType(maxWidth, Integer)
     End Sub

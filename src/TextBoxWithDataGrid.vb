@@ -392,7 +392,7 @@ Partial Public Class TextBoxWithDataGrid
                 End If
             End If
 
-            If IsNothing(DataSource) Then
+            If IsNothing(DataSource) Or e.Handled Then
                 Exit Sub
             End If
 
@@ -407,19 +407,19 @@ Partial Public Class TextBoxWithDataGrid
             dt = DataSource
             dt2 = dt.Copy
 
-            ' This throws when DisplayMember is Nothing. An empty DisplayMember falls back to the
-            ' first column.
-            If Trim(DisplayMember.ToString) = "" Then
+            ' An empty or unset DisplayMember falls back to the first column.
+            If Trim(DisplayMember) = "" Then
                 If dt.Columns.Count > 0 Then
                     DisplayMember = dt.Columns(0).ColumnName
                 End If
             End If
             dt2.DefaultView.Sort = DisplayMember
             ' The prefix is the editor text up to the caret plus the typed key. For example, with
-            ' text "cab", the caret at 2 and "r" typed, rows are filtered on "car%". The filter is
+            ' text "cab", the caret at 2 and "r" typed, rows are filtered on "car%". Brackets and
+            ' wildcards are bracketed and quotes doubled, so each matches as itself. The filter is
             ' set on a copy so the grid's own view stays unfiltered.
-            dt2.DefaultView.RowFilter = DisplayMember & " like '" & Mid(Mid(UltraTextBox1.Text, 1, UltraTextBox1.SelectionStart) _
-                                & e.KeyChar.ToString, 1, UltraTextBox1.SelectionStart + 1) & "%'"
+            dt2.DefaultView.RowFilter = DisplayMember & " like '" & Replace(System.Text.RegularExpressions.Regex.Replace(Mid(Mid(UltraTextBox1.Text, 1, UltraTextBox1.SelectionStart) _
+                                & e.KeyChar.ToString, 1, UltraTextBox1.SelectionStart + 1), "[\[\]*%]", "[$0]"), "'", "''") & "%'"
             Dim k As Int32
             k = -1
             If dt2.DefaultView.Count > 0 Then
@@ -613,6 +613,7 @@ Partial Public Class TextBoxWithDataGrid
                 dt.DefaultView.RowFilter = Nothing
             End If
         Catch ex As Exception
+            If TypeOf DataSource Is DataTable Then CType(DataSource, DataTable).DefaultView.RowFilter = Nothing
             Return ""
         End Try
         Return o

@@ -38,6 +38,42 @@ Public Class ComboBoxWithGridTests
         Assert.Equal("carton", CurrentName())
         TypeIn(combo, "x")
         Assert.Equal("cartx", combo.Text)
+        ' A bracket before the caret is matched as itself.
+        combo.Text = "["
+        combo.SelectionStart = 1
+        TypeIn(combo, "c")
+        Assert.Equal("[c", combo.Text)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutADisplayMemberTheFirstColumnIsShown()
+        combo.DataTableObject = table
+        TypeIn(combo, "c")
+        Assert.Equal("car", combo.Text)
+        combo.DisplayMember = Nothing
+        combo.Text = "pear"
+        combo.SearchMatchingValue()
+        Assert.Equal("pear", combo.SelectedValue)
+    End Sub
+
+    <Fact>
+    Public Sub EnabledAndVisibleCanBeSetBeforeTheComboHasAParent()
+        Dim other As New ComboBoxWithGrid With {.Enabled = False, .Visible = False}
+        host.Form.Controls.Add(other)
+        Assert.False(other.Grid.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutItsArrowBitmapTheComboStillGetsItsGrid()
+        Dim folder As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "NoArrowBitmap")).FullName
+        Try
+            Dim other As New ComboBoxWithGrid
+            host.Form.Controls.Add(other)
+            Assert.NotNull(other.Grid)
+        Finally
+            Environment.CurrentDirectory = folder
+        End Try
     End Sub
 
     <Fact>
@@ -129,6 +165,12 @@ Public Class ComboBoxWithGridTests
         combo.Text = "ca"
         Leave(combo)
         Assert.Equal("", price.Text)
+        ' Trailing blanks, as in fixed-width columns, are not shown and still match.
+        table.Rows.Add("plum  ", 50, 1.25D, New DateTime(2024, 6, 1), False, "")
+        combo.Text = ""
+        TypeIn(combo, "pl")
+        Leave(combo)
+        Assert.Equal(1.25D.ToString(), price.Text)
     End Sub
 
     <Fact>
@@ -172,6 +214,9 @@ Public Class ComboBoxWithGridTests
 
     <Fact>
     Public Sub SpareWidthIsSpreadOverTheColumns()
+        ' A deleted row is in the table but not in the grid.
+        table.AcceptChanges()
+        table.Rows(3).Delete()
         Bind()
         Dim styles As GridColumnStylesCollection = combo.Grid.TableStyles(0).GridColumnStyles
         Dim before As Integer() = styles.Cast(Of DataGridColumnStyle).Select(Function(s) s.Width).ToArray()

@@ -21,8 +21,12 @@ Public Class DatagridFormattedTests
     <Fact>
     Public Sub AutoSizeColumnsFitsEachColumnToItsWidestText()
         Dim grid As New DatagridFormatted With {.AutoSizeColumns = True}
+        Dim table As DataTable = FormHost.Products()
+        ' A deleted row is in the table but not in the grid.
+        table.AcceptChanges()
+        table.Rows(3).Delete()
         Using New FormHost(grid)
-            grid.DataTableObject = FormHost.Products()
+            grid.DataTableObject = table
             Dim columns As GridColumnStylesCollection = grid.TableStyles(0).GridColumnStyles
             Using g As Graphics = grid.CreateGraphics()
                 Dim measure = Function(text As String) CInt(g.MeasureString(text, grid.Font, 500, StringFormat.GenericTypographic).Width)

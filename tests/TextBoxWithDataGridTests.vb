@@ -33,6 +33,22 @@ Public Class TextBoxWithDataGridTests
         Assert.Equal("on", Editor.SelectedText)
         Assert.Equal("carton", box.UltraGrid.ActiveRow.Cells("Name").Value)
         Assert.Equal("carton", box.Text)
+        ' A quote or bracket before the caret is matched as itself.
+        table.Rows.Add("O'Brien", 50, 1D, New DateTime(2024, 5, 5), False)
+        Editor.Text = ""
+        TypeIn(Editor, "O")
+        Editor.SelectionStart = 7
+        TypeIn(Editor, "s")
+        Assert.Equal("O'Briens", Editor.Text)
+        Editor.Text = "["
+        Editor.SelectionStart = 1
+        TypeIn(Editor, "c")
+        Assert.Equal("[c", Editor.Text)
+        ' Without a display member the first column is used.
+        box.DisplayMember = Nothing
+        Editor.Text = ""
+        TypeIn(Editor, "p")
+        Assert.Equal("pear", Editor.Text)
     End Sub
 
     <Fact>
@@ -113,6 +129,7 @@ Public Class TextBoxWithDataGridTests
         Assert.Equal("50", box.GetValueOf("Name", "O'Brien", False, "Code"))
         Assert.Equal("pear", box.GetValueOf("Code", 40, True))
         Assert.Equal("", box.GetValueOf("Code", 99, True))
+        Assert.Equal("", box.GetValueOf("Code", 40, True, "NoSuchColumn"))
         Assert.Equal("", table.DefaultView.RowFilter)
         Assert.Equal(5, box.UltraGrid.RowCount)
     End Sub
