@@ -194,7 +194,7 @@ Public Class ComboBoxWithGrid
             AddHandler _grid.GotFocus, AddressOf Grid_GotFocus
             AddHandler _cmdok.Click, AddressOf cmdOk_Click
             ' Releasing the mouse over the grid counts as picking the current row.
-            AddHandler _grid.MouseUp, AddressOf Grid_MouseDown
+            AddHandler _grid.MouseUp, AddressOf Grid_MouseUp
             AddHandler _cmdok.MouseUp, AddressOf cmdOK_MouseUp
             AddHandler _cmdok.MouseDown, AddressOf cmdOK_MouseDown
             AddHandler Parent.Click, AddressOf Parent_Form_Click
@@ -223,7 +223,7 @@ Public Class ComboBoxWithGrid
         Grid.Select(Grid.CurrentRowIndex)
     End Sub
 
-    Private Sub Grid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Grid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         HideGrid()
         If Grid.CurrentRowIndex < 0 Then Exit Sub
         If IsNothing(DisplayMember) Then Exit Sub

@@ -25,7 +25,7 @@ Partial Public Class TextBoxWithDataGrid
     Private _widthdatagrid As Int32 = 200
     Private _widthtextbox As Int32 = 100
     Private _automaticcomboopen As Boolean = False
-    Private MouseClick As Boolean = True
+    Private HideOnSelect As Boolean = True
 
     Private _isnumeric As Boolean
     Private _isinteger As Boolean
@@ -268,11 +268,11 @@ Partial Public Class TextBoxWithDataGrid
 
     Private Sub UltraTextBox1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles UltraTextBox1.KeyDown
         Try
-            MouseClick = False
+            HideOnSelect = False
             If e.KeyCode = Keys.Down Then
                 If UltraGrid1.Visible = False Then
                     ShowDatagrid()
-                    MouseClick = True
+                    HideOnSelect = True
                 End If
                 UltraGrid1.Focus()
                 If Not IsNothing(UltraGrid1.ActiveRow) Then
@@ -299,13 +299,13 @@ Partial Public Class TextBoxWithDataGrid
                     ValueFieldValue = UltraGrid1.ActiveRow.Cells(ValueFieldName).Value
                 End If
             End If
-            ' MouseClick is True after a click or after ShowDatagrid, and then a selection closes
+            ' HideOnSelect is True after a click or after ShowDatagrid, and then a selection closes
             ' the grid. The keyboard handlers clear it so that moving through rows keeps the grid
             ' open. It is reset to True for the next change.
-            If MouseClick = True Then
+            If HideOnSelect = True Then
                 HideDatagrid()
             End If
-            MouseClick = True
+            HideOnSelect = True
         Catch ex As Exception
             MsgBox(ex.ToString)
         End Try
@@ -452,7 +452,7 @@ Partial Public Class TextBoxWithDataGrid
     End Sub
 
     Private Sub UltraGrid1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles UltraGrid1.Click
-        MouseClick = True
+        HideOnSelect = True
     End Sub
 
     Private Sub UltraTextBox1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles UltraTextBox1.KeyUp
@@ -470,21 +470,21 @@ Partial Public Class TextBoxWithDataGrid
         End If
     End Sub
 
-    Private Sub UltraTextBox1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles UltraTextBox1.TextChanged
+    Private Sub UltraTextBox1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles UltraTextBox1.TextChanged
         Me.Text = UltraTextBox1.Text
     End Sub
 
-    Private Sub TextBoxWithDataGrid_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
+    Private Sub TextBoxWithDataGrid_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
         UltraTextBox1.Text = Me.Text
     End Sub
 
-    Private Sub UltraTextBox1_ValueChanged_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles UltraTextBox1.ValueChanged
+    Private Sub UltraTextBox1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles UltraTextBox1.ValueChanged
         Me.Text = UltraTextBox1.Text
     End Sub
 
     Private Sub UltraGrid1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles UltraGrid1.KeyUp
         Try
-            MouseClick = False
+            HideOnSelect = False
             ' Enter, Escape and Tab close the grid and send focus back to the editor.
             If e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Escape Or e.KeyCode = Keys.Tab Then
                 HideDatagrid()
@@ -559,8 +559,8 @@ Partial Public Class TextBoxWithDataGrid
 
     Public Sub ShowDatagrid()
         Try
-            ' Opening the grid arms MouseClick, so the next selection closes it.
-            MouseClick = True
+            ' Opening the grid arms HideOnSelect, so the next selection closes it.
+            HideOnSelect = True
             UltraGrid1.Visible = True
             Me.Height = UltraTextBox1.Height + Panel1.Height
         Catch ex As Exception
