@@ -23,13 +23,13 @@ Public Class BindingObjectCollection
     ''' </summary>
     Overloads Sub Add(ByVal pBindingObject As Object, ByVal PropertyName As String, ByVal BindColumnName As String)
 
-        Dim pluconfig As New BindingObjectClass
+        Dim bindingobject As New BindingObjectClass
 
-        pluconfig.BindColumnName = BindColumnName
-        pluconfig.ObjectInstance = pBindingObject
-        pluconfig.PropertyName = PropertyName
-        pluconfig.PropertyValue = Nothing
-        List.Add(pluconfig)
+        bindingobject.BindColumnName = BindColumnName
+        bindingobject.ObjectInstance = pBindingObject
+        bindingobject.PropertyName = PropertyName
+        bindingobject.PropertyValue = Nothing
+        List.Add(bindingobject)
 
     End Sub
 

@@ -365,13 +365,13 @@ Public Class ComboBoxWithGrid
                 Grid.CurrentRowIndex = indexx
                 ' The caret goes just after the typed character. The rest of the completed value
                 ' stays selected, so the next keystroke replaces it.
-                Dim junk As Integer = SelectionStart + 1
+                Dim caretposition As Integer = SelectionStart + 1
 
 
                 Dim obj As Object = DataTableObject.DefaultView(indexx).Item(DisplayMember).ToString
                 obj = IIf(IsDBNull(obj) = True, "", obj.ToString)
                 Text = RTrim(obj)
-                SelectionStart = junk
+                SelectionStart = caretposition
                 SelectionLength = Len(Text)
                 ' The key is marked handled because Text already contains the typed character
                 ' through the completed value.
@@ -658,11 +658,11 @@ Public Class ComboBoxWithGrid
         a = 0
         ' The header is measured too, so a column is never narrower than its caption. Text wraps
         ' at 500 pixels, so one long value cannot widen a column past that.
-        Dim foo As SizeF = g.MeasureString(DataTableObject.Columns(col).ColumnName, Grid.Font, 500, sf)
-        If foo.Width > longest Then longest = foo.Width
+        Dim textsize As SizeF = g.MeasureString(DataTableObject.Columns(col).ColumnName, Grid.Font, 500, sf)
+        If textsize.Width > longest Then longest = textsize.Width
         Do Until a = numRows
-            foo = g.MeasureString(Grid.Item(a, col).ToString, Grid.Font, 500, sf)
-            If foo.Width > longest Then longest = foo.Width
+            textsize = g.MeasureString(Grid.Item(a, col).ToString, Grid.Font, 500, sf)
+            If textsize.Width > longest Then longest = textsize.Width
             a += 1
         Loop
         g.Dispose()
@@ -771,13 +771,13 @@ Public Class ComboBoxWithGrid
                 If Grid.CurrentRowIndex >= 0 Then Grid.UnSelect(Grid.CurrentRowIndex)
                 Grid.Select(indexx)
                 Grid.CurrentRowIndex = indexx
-                Dim junk As Integer = SelectionStart + 1
+                Dim caretposition As Integer = SelectionStart + 1
 
 
                 Dim obj As Object = DataTableObject.DefaultView(indexx).Item(DisplayMember).ToString
                 obj = IIf(IsDBNull(obj) = True, "", obj.ToString)
                 Text = RTrim(obj)
-                SelectionStart = junk
+                SelectionStart = caretposition
                 SelectionLength = Len(Text)
             End If
         Catch ex As Exception
