@@ -45,8 +45,7 @@ Public Class ComboBoxWithGrid
                 Return ""
             End If
             Dim objx As Object = Grid.Item(Grid.CurrentRowIndex, DataTableObject.Columns(DisplayMember).Ordinal)
-            Dim y As String = RTrim(objx.ToString())
-            Return y
+            Return RTrim(objx.ToString())
         End Get
         Set(ByVal Value As String)
             _selectedvalue = Value
@@ -339,8 +338,7 @@ Public Class ComboBoxWithGrid
 
             ' The filter is applied to a copy, so the bound table's own DefaultView, which the
             ' grid shows, keeps all its rows.
-            Dim datatabletemp As New System.Data.DataTable
-            datatabletemp = DataTableObject.Copy
+            Dim datatabletemp As System.Data.DataTable = DataTableObject.Copy
             If Trim(DisplayMember) = "" Then
                 If DataTableObject.Columns.Count > 0 Then DisplayMember = DataTableObject.Columns.Item(0).ColumnName
             End If
@@ -754,8 +752,7 @@ Public Class ComboBoxWithGrid
         Try
             If IsNothing(DataTableObject) Then Exit Sub
 
-            Dim datatabletemp As New System.Data.DataTable
-            datatabletemp = DataTableObject.Copy
+            Dim datatabletemp As System.Data.DataTable = DataTableObject.Copy
             ' When the display member is blank, the first column is used.
             If Trim(DisplayMember) = "" Then
                 If DataTableObject.Columns.Count > 0 Then DisplayMember = DataTableObject.Columns.Item(0).ColumnName

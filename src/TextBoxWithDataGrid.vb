@@ -126,8 +126,7 @@ Partial Public Class TextBoxWithDataGrid
                 ' The sort applies now only if DataSource was set first. Otherwise it is applied
                 ' on the first auto-complete match.
                 If Not IsNothing(DataSource) Then
-                    Dim dt As New DataTable
-                    dt = DataSource
+                    Dim dt As DataTable = DataSource
                     If Not IsNothing(DisplayMember) Then
                         dt.DefaultView.Sort = _displaymember
                     End If
@@ -401,11 +400,8 @@ Partial Public Class TextBoxWithDataGrid
             End If
             ' DataSource must be a DataTable. Any other type throws here and is reported by the
             ' message box below.
-            Dim dt As New DataTable
-            Dim dt2 As New DataTable
-
-            dt = DataSource
-            dt2 = dt.Copy
+            Dim dt As DataTable = DataSource
+            Dim dt2 As DataTable = dt.Copy
 
             ' An empty or unset DisplayMember falls back to the first column.
             If Trim(DisplayMember) = "" Then
@@ -426,7 +422,7 @@ Partial Public Class TextBoxWithDataGrid
                 dt.DefaultView.Sort = DisplayMember
                 ' With several rows sharing the first match's display text, Find returns the index
                 ' of one of them.
-                k = dt.DefaultView.Find(CStr(dt2.DefaultView(0).Item(DisplayMember).ToString))
+                k = dt.DefaultView.Find(dt2.DefaultView(0).Item(DisplayMember).ToString)
             End If
             If k >= 0 Then
                 ' k is an index into the DefaultView sorted by DisplayMember, and it is also used
@@ -600,8 +596,7 @@ Partial Public Class TextBoxWithDataGrid
         Dim o As String = ""
         Try
             If IsNothing(Me.DataSource) = False Then
-                Dim dt As New DataTable
-                dt = DataSource
+                Dim dt As DataTable = DataSource
                 Dim v As String = InputColumnValue.ToString
                 If IsValue = False Then v = Replace(v, "'", "''")
                 dt.DefaultView.RowFilter = InputColumnName & "=" & IIf(IsValue = True, "", "'") & v & IIf(IsValue = True, "", "'")
